@@ -459,7 +459,7 @@ Partial Public NotInheritable Class BackupJob
                     Dim webResponse As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
                     webResponse.Close()
                     Dim certificate = request.ServicePoint.Certificate
-                    Dim certificate2 = New Security.Cryptography.X509Certificates.X509Certificate2(certificate)
+                    Dim certificate2 = New Global.System.Security.Cryptography.X509Certificates.X509Certificate2(certificate)
                     SSLThumbPrint = certificate2.Thumbprint
                 Catch ex As Exception
                     ' This run's snapshot is removed before rethrowing, so a failed connection

@@ -22,7 +22,7 @@ Public NotInheritable Class CompatibilityException
 		MyBase.New(msg)
 		Status = reason
 		' Logs the short Description of the status, not the enum name, followed by the message.
-		Log.ady(Resources2.ni(1028057717) & EnumHelper.GetEnumDescription(reason) & Resources2.ni(1028057726) & msg)
+		Log.Write(Resources2.GetString(1028057717) & EnumHelper.GetEnumDescription(reason) & Resources2.GetString(1028057726) & msg)
 	End Sub
 
 	Public Enum CompatibilityStatus As Integer

@@ -16,6 +16,6 @@ Public NotInheritable Class ReportedException
 	Public Sub New(Optional ByVal detailText As String = "")
 		' Detail is kept separately; the base exception message is not set from it.
 		Detail = detailText
-		Log.ady(Resources2.ni(1028053271))
+		Log.Write(Resources2.GetString(1028053271))
 	End Sub
 End Class
