@@ -444,9 +444,10 @@ namespace SqlServerStandIn
                         if (type == 0x6D) return length == 4 ? BitConverter.ToSingle(data, 0) : BitConverter.ToDouble(data, 0);
                         if (type == 0x6F)
                         {
-                            var day = new DateTime(1900, 1, 1).AddDays(BitConverter.ToInt32(data, 0));
-                            var date = length == 4 ? day.AddMinutes(BitConverter.ToUInt16(data, 2)) : day.AddMilliseconds(Math.Round(BitConverter.ToUInt32(data, 4) / 0.3));
-                            if (length == 4) date = new DateTime(1900, 1, 1).AddDays(BitConverter.ToUInt16(data, 0)).AddMinutes(BitConverter.ToUInt16(data, 2));
+                            // smalldatetime: days and minutes; datetime: days and 300ths of a second.
+                            var date = length == 4
+                                ? new DateTime(1900, 1, 1).AddDays(BitConverter.ToUInt16(data, 0)).AddMinutes(BitConverter.ToUInt16(data, 2))
+                                : new DateTime(1900, 1, 1).AddDays(BitConverter.ToInt32(data, 0)).AddMilliseconds(Math.Round(BitConverter.ToUInt32(data, 4) / 0.3));
                             return date.ToString("yyyy-MM-dd HH:mm:ss.fff", CultureInfo.InvariantCulture);
                         }
                         return length == 1 ? data[0] : length == 2 ? BitConverter.ToInt16(data, 0) : length == 4 ? BitConverter.ToInt32(data, 0) : (object)BitConverter.ToInt64(data, 0);

@@ -14,17 +14,14 @@ namespace ZALNOVIO.Library.ADORepository
 
         public static Computer GetComputerById_Cached(int computerId)
         {
-            Computer computer;
-            if (cache.TryGetValue(computerId, out computer)) return computer;
-            computer = RepositoryHelper.Query("SELECT Name, DomainId, CredentialId, FullyQualifyWMI FROM Computer WHERE Id = @Id",
+            return RepositoryHelper.Cached(cache, computerId, false, id => RepositoryHelper.Query("SELECT Name, DomainId, CredentialId, FullyQualifyWMI FROM Computer WHERE Id = @Id",
                 r => new Computer
                 {
                     Name = r["Name"].ToString(),
                     DomainId = Convert.ToInt32(r["DomainId"]),
                     CredentialId = Convert.ToInt32(r["CredentialId"]),
                     FullyQualifyWMI = Convert.ToBoolean(r["FullyQualifyWMI"])
-                }, "@Id", computerId).FirstOrDefault();
-            return computer == null ? null : cache.GetOrAdd(computerId, computer);
+                }, "@Id", id).FirstOrDefault());
         }
     }
 
@@ -34,12 +31,9 @@ namespace ZALNOVIO.Library.ADORepository
 
         public static Domains GetDomainsById_Cached(int domainId)
         {
-            Domains domain;
-            if (cache.TryGetValue(domainId, out domain)) return domain;
-            domain = RepositoryHelper.Query("SELECT IsWorkgroup, FullyQualifiedName FROM Domains WHERE Id = @Id",
+            return RepositoryHelper.Cached(cache, domainId, false, id => RepositoryHelper.Query("SELECT IsWorkgroup, FullyQualifiedName FROM Domains WHERE Id = @Id",
                 r => new Domains { IsWorkgroup = Convert.ToBoolean(r["IsWorkgroup"]), FullyQualifiedName = r["FullyQualifiedName"].ToString() },
-                "@Id", domainId).FirstOrDefault();
-            return domain == null ? null : cache.GetOrAdd(domainId, domain);
+                "@Id", id).FirstOrDefault());
         }
     }
 
@@ -50,11 +44,8 @@ namespace ZALNOVIO.Library.ADORepository
         /// <summary>forceRefresh reads the credential again instead of taking the cached one.</summary>
         public static Credentials GetCredentialsById_Cached(int credentialId, bool forceRefresh)
         {
-            Credentials credential;
-            if (!forceRefresh && cache.TryGetValue(credentialId, out credential)) return credential;
-            credential = RepositoryHelper.Query("SELECT DomainId FROM Credentials WHERE Id = @Id",
-                r => new Credentials { DomainId = Convert.ToInt32(r["DomainId"]) }, "@Id", credentialId).FirstOrDefault();
-            return credential == null ? null : cache[credentialId] = credential;
+            return RepositoryHelper.Cached(cache, credentialId, forceRefresh, id => RepositoryHelper.Query("SELECT DomainId FROM Credentials WHERE Id = @Id",
+                r => new Credentials { DomainId = Convert.ToInt32(r["DomainId"]) }, "@Id", id).FirstOrDefault());
         }
     }
 

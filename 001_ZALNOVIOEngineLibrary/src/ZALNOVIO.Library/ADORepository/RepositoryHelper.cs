@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Concurrent;
 using System.Collections.Generic;
 using System.Configuration;
 using System.Data.SqlClient;
@@ -39,6 +40,15 @@ namespace ZALNOVIO.Library.ADORepository
                 }
             }
             return rows;
+        }
+
+        /// <summary>The cached item for id, loaded and kept when there is none (or refresh is set); a null load is not kept.</summary>
+        internal static T Cached<T>(ConcurrentDictionary<int, T> cache, int id, bool refresh, Func<int, T> load) where T : class
+        {
+            T item;
+            if (!refresh && cache.TryGetValue(id, out item)) return item;
+            item = load(id);
+            return item == null ? null : cache[id] = item;
         }
 
         private static SqlCommand Command(SqlConnection connection, string sql, object[] nameValuePairs)
