@@ -378,11 +378,12 @@ namespace SqlServerStandIn
 
             private void WriteResult(ResultSet result)
             {
+                var kinds = Enumerable.Range(0, result.Names.Count).Select(i => KindOf(result, i)).ToArray();
                 w.Write((byte)0x81); w.Write((ushort)result.Names.Count);
                 for (var i = 0; i < result.Names.Count; i++)
                 {
                     w.Write(0); w.Write((ushort)0x0001); // user type; nullable
-                    switch (KindOf(result, i))
+                    switch (kinds[i])
                     {
                         case "int": w.Write((byte)0x26); w.Write((byte)4); break;
                         case "bigint": w.Write((byte)0x26); w.Write((byte)8); break;
@@ -397,7 +398,7 @@ namespace SqlServerStandIn
                 foreach (var row in result.Rows)
                 {
                     w.Write((byte)0xD1);
-                    for (var i = 0; i < row.Length; i++) WriteValue(KindOf(result, i), row[i]);
+                    for (var i = 0; i < row.Length; i++) WriteValue(kinds[i], row[i]);
                 }
             }
 

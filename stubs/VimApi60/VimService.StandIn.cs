@@ -15,6 +15,7 @@ namespace VimApi_60
         private XDocument inventory;
         private readonly Dictionary<string, XElement> objects = new Dictionary<string, XElement>();
         private int nextId;
+        private static readonly Dictionary<string, string> types = new Dictionary<string, string> { { "folder", "Folder" }, { "datacenter", "Datacenter" }, { "vm", "VirtualMachine" }, { "snapshot", "VirtualMachineSnapshot" }, { "task", "Task" } };
 
         public ServiceContent RetrieveServiceContent(ManagedObjectReference _this)
         {
@@ -72,11 +73,10 @@ namespace VimApi_60
                 case "snapshot":
                     return SnapshotInfo(element);
                 case "layoutEx.file":
-                    return element.Elements("file").Select(f => new VirtualMachineFileLayoutExFileInfo
+                    return element.Elements("file").Select(f =>
                     {
-                        name = (string)f.Attribute("name"),
-                        type = (string)f.Attribute("type"),
-                        size = File.Exists(LocalPath((string)f.Attribute("name"))) ? new FileInfo(LocalPath((string)f.Attribute("name"))).Length : 0
+                        var file = new FileInfo(LocalPath((string)f.Attribute("name")));
+                        return new VirtualMachineFileLayoutExFileInfo { name = (string)f.Attribute("name"), type = (string)f.Attribute("type"), size = file.Exists ? file.Length : 0 };
                     }).ToArray();
                 case "config.hardware.device":
                     return Devices(element);
@@ -183,7 +183,6 @@ namespace VimApi_60
 
         private ManagedObjectReference RefOf(XElement element)
         {
-            var types = new Dictionary<string, string> { { "folder", "Folder" }, { "datacenter", "Datacenter" }, { "vm", "VirtualMachine" }, { "snapshot", "VirtualMachineSnapshot" }, { "task", "Task" } };
             var value = (string)element.Attribute("moRef");
             if (value == null)
             {
