@@ -150,13 +150,14 @@ namespace ZALNOVIO.EngineLibrary
                 string str = aliasToken.Replace("[", "\\[").Replace("]", "\\]");
                 regex.Append(string.Concat("(?<=[\\s,\\(])", str, "\\)*\\s*\\.+"));
             }
-            // Structure hash. WHERE clause spans in a local copy are blanked with padding, so
-            // their contents do not count here. The text is then scrubbed, re-tokenized, and the
-            // string hashes of the remaining tokens are added up.
+            // Structure hash. WHERE clause spans in a local copy of the visited text are blanked
+            // with padding, so their contents do not count here. The text is then scrubbed,
+            // re-tokenized, and the string hashes of the remaining tokens are added up.
+            string visitedSql = this.FullSql;
             Task<long> logicTask = new Task<long>(() =>
             {
                 long num = (long)0;
-                string str1 = this.FullSql;
+                string str1 = visitedSql;
                 foreach (SqlWhereClause sqlWhereClause in WhereClauses)
                 {
                     // Same-length padding keeps later clause offsets valid, because no clause
@@ -183,18 +184,20 @@ namespace ZALNOVIO.EngineLibrary
             });
             // WHERE clause hash. Each clause's text, with padding stripped, is tokenized and its
             // token hashes are added. The factor 17 keeps a token inside a WHERE clause from
-            // counting the same as the same token elsewhere.
+            // counting the same as the same token elsewhere. The clauses are taken innermost
+            // first (the visit records an outer clause before the clauses nested in it), so a
+            // clause is read before the clause around it is compacted.
             Task<long> litTask = new Task<long>(() =>
             {
                 long num = (long)0;
-                foreach (SqlWhereClause sqlWhereClause in WhereClauses)
+                foreach (SqlWhereClause sqlWhereClause in Enumerable.Reverse(WhereClauses))
                 {
                     // The clause text already has "?" in place of literals from the visit, so
                     // different literal values give the same contribution.
                     string str = this.FullSql.Substring(sqlWhereClause.StartLocation.Offset, sqlWhereClause.Length).
                         Replace(SQLStatementLogicHashCore.paddingCharacter.ToString(), string.Empty);
                     // The clause is written back padded to its original length, which keeps
-                    // offsets valid for any later clause.
+                    // offsets valid for any later clause that is not nested in it.
                     this.FullSql = this.FullSql.Remove(sqlWhereClause.StartLocation.Offset, sqlWhereClause.Length).
                         Insert(sqlWhereClause.StartLocation.Offset, str.PadRight(sqlWhereClause.Length, SQLStatementLogicHashCore.paddingCharacter));
                     foreach (Token tokenList in Parser.Parse(str, parseOptions).Script.Tokens.Where<Token>((Token x) =>

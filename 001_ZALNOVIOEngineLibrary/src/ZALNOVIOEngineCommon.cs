@@ -92,13 +92,13 @@ namespace ZALNOVIO.EngineLibrary
             System.Management.ManagementScope wmiScopeMSCluster = null;
 
             wmiConnectionOptions = WMI.GetWMIConnectionOptions();
-            // Unlike PingComputer, this passes the domain name whenever FullyQualifyWMI is set,
-            // without checking IsWorkgroup.
-            wmiScopeCIMv2 = WMI.GetWMIManagementScope(wmiConnectionOptions, "cimv2", (computer.FullyQualifyWMI ? computerDomain.FullyQualifiedName : null), computer.Name);
-            wmiScopeWMI = WMI.GetWMIManagementScope(wmiConnectionOptions, "wmi", (computer.FullyQualifyWMI ? computerDomain.FullyQualifiedName : null), computer.Name);
+            // As in PingComputer, the domain name is passed only when FullyQualifyWMI is set and
+            // the domain is not a workgroup.
+            wmiScopeCIMv2 = WMI.GetWMIManagementScope(wmiConnectionOptions, "cimv2", (computer.FullyQualifyWMI && !computerDomain.IsWorkgroup ? computerDomain.FullyQualifiedName : null), computer.Name);
+            wmiScopeWMI = WMI.GetWMIManagementScope(wmiConnectionOptions, "wmi", (computer.FullyQualifyWMI && !computerDomain.IsWorkgroup ? computerDomain.FullyQualifiedName : null), computer.Name);
             // The cluster namespace gets its own options with PacketPrivacy authentication rather
             // than sharing the options used for cimv2 and wmi.
-            wmiScopeMSCluster = WMI.GetWMIManagementScope(WMI.GetWMIConnectionOptions(System.Management.AuthenticationLevel.PacketPrivacy), "MSCluster", (computer.FullyQualifyWMI ? computerDomain.FullyQualifiedName : null), computer.Name);
+            wmiScopeMSCluster = WMI.GetWMIManagementScope(WMI.GetWMIConnectionOptions(System.Management.AuthenticationLevel.PacketPrivacy), "MSCluster", (computer.FullyQualifyWMI && !computerDomain.IsWorkgroup ? computerDomain.FullyQualifiedName : null), computer.Name);
 
             return new ZALNOVIOEngineConnectionInfo()
 			{

@@ -16,6 +16,7 @@ public class LogicHashTests
     [InlineData("SELECT o.a FROM t o JOIN u ON u.id = o.id", "SELECT x.a FROM t AS x JOIN u ON u.id = x.id")]
     [InlineData("SELECT CAST(a AS varchar(10)) FROM t", "SELECT CAST(a AS varchar(200)) FROM t")]
     [InlineData("SELECT d.a FROM (SELECT a FROM t) d", "SELECT e.a FROM (SELECT a FROM t) e")]
+    [InlineData("SELECT a FROM t WHERE x = 1 AND y IN (SELECT b FROM u WHERE z = 2)", "SELECT a FROM t WHERE x = 12345 AND y IN (SELECT b FROM u WHERE z = 2)")]
     public void EquivalentStatementsHashTheSame(string first, string second)
     {
         Assert.Equal(Hex(first), Hex(second));

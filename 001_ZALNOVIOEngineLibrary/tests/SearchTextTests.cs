@@ -6,9 +6,9 @@ public class SearchTextTests
     [Fact]
     public void StripFormattingRemovesCommentsStringsAndOtherCharacters()
     {
-        var text = "SELECT  col_1, [Name] /* block\n comment */ FROM dbo.T WHERE x = 'it''s' -- line\n AND @p > 3 -- trailing";
+        var text = "SELECT  col_1, [Name] /* block\n comment */ FROM dbo.T WHERE x = 'it''s' AND y = 'z' -- line\n AND @p > 3 -- trailing";
 
-        Assert.Equal("SELECT col_ Name FROM dbo T WHERE x AND @p trailing", Parser.StripFormatting(text));
+        Assert.Equal("SELECT col_ Name FROM dbo T WHERE x AND y AND @p", Parser.StripFormatting(text));
     }
 
     [Fact]
@@ -24,6 +24,6 @@ public class SearchTextTests
     {
         var tokens = Parser.Tokenize("SELECT x as GetUserName and AND t");
 
-        Assert.Equal(new[] { "SELECT", "GetUserName", "AND", "get", "user", "name" }, tokens);
+        Assert.Equal(new[] { "SELECT", "GetUserName", "get", "user", "name" }, tokens);
     }
 }

@@ -28,8 +28,8 @@ namespace ZALNOVIO.EngineLibrary.SearchCache
             {
                 if (exclusionWords == null)
                 {
-                    // Excluded words are matched case-sensitively against the stripped text, so
-                    // "AND" in upper case is not excluded.
+                    // Excluded words are matched against the lower-cased words of the stripped
+                    // text, so "AND" in upper case is excluded too.
                     exclusionWords = "as,and,or".Split(new char[] { ',' }).ToList();
                 }
                 return exclusionWords;
@@ -91,9 +91,7 @@ namespace ZALNOVIO.EngineLibrary.SearchCache
             }
             catch
             {
-                // Unlike the other counters, this increment takes no lock, so concurrent failures
-                // can be undercounted.
-                exceptions++;
+                Interlocked.Increment(ref exceptions);
             }
         }
 
@@ -163,7 +161,8 @@ namespace ZALNOVIO.EngineLibrary.SearchCache
                 }
                 catch
                 {
-                    exceptions++;
+                    Interlocked.Increment(ref exceptions);
+                    throw;
                 }
             }
         }
@@ -178,12 +177,11 @@ namespace ZALNOVIO.EngineLibrary.SearchCache
             // strip out comments
             text = new Regex(@"/\*((?!\*/).)*\*/", RegexOptions.Singleline).Replace(text, " ");
 
-            // A line comment with no newline after it, at the very end of the text, is not
-            // removed.
-            text = new Regex(@"--(.*?)\r?\n").Replace(text, " ");
+            // A line comment ends at its newline or at the end of the text.
+            text = new Regex(@"--(.*?)(\r?\n|$)").Replace(text, " ");
 
-            // remove all single quote string constants
-            text = new Regex(@"'.*'").Replace(text, " ");
+            // remove all single quote string constants, each one on its own
+            text = new Regex(@"'.*?'").Replace(text, " ");
 
             // remove everything that we dont want
             text = new Regex("[^a-zA-Z _@]").Replace(text, " ");
@@ -227,7 +225,7 @@ namespace ZALNOVIO.EngineLibrary.SearchCache
                 // After StripFormatting the words are separated by single spaces, so splitting on
                 // a space alone leaves no empty entries except for empty text.
                 var splitWords = text.Split(new Char[] { ' ' })
-                    .Where(res => !Exclusions.Any(e => e == res))
+                    .Where(res => !Exclusions.Any(e => e == res.ToLower()))
                     .ToList();
 
                 var bonusWords = new List<string>();
@@ -260,7 +258,7 @@ namespace ZALNOVIO.EngineLibrary.SearchCache
             }
             catch
             {
-                exceptions++;
+                Interlocked.Increment(ref exceptions);
             }
             return null;
         }
