@@ -108,8 +108,9 @@ namespace Velnorel.AutoUpdate.ApiClient.Library.Models
 
         /// <summary>
         /// Picks minutes below one hour, hours below one day, and days otherwise. Math.Round uses
-        /// banker's rounding, so 2.5 rounds to 2. Examples: 45 minutes gives "45 minutes ago" and
-        /// 3.6 hours gives "4 hours ago".
+        /// banker's rounding, so 2.5 rounds to 2. The unit is singular only for a rounded value of
+        /// 1. Examples: 45 minutes gives "45 minutes ago", 1.6 hours gives "2 hours ago" and 3.6
+        /// hours gives "4 hours ago".
         /// </summary>
         public string NotificationAgingString
         {
@@ -121,7 +122,7 @@ namespace Velnorel.AutoUpdate.ApiClient.Library.Models
 
                 if (notificationAge.TotalMinutes < 60)
                 {
-                    if (notificationAge.TotalMinutes > 2)
+                    if (Math.Round(notificationAge.TotalMinutes, 0) != 1)
                     {
                         return String.Format("{0} minutes ago", Math.Round(notificationAge.TotalMinutes, 0));
                     }
@@ -132,7 +133,7 @@ namespace Velnorel.AutoUpdate.ApiClient.Library.Models
                 }
                 else if (notificationAge.TotalHours < 24)
                 {
-                    if (notificationAge.TotalHours > 2)
+                    if (Math.Round(notificationAge.TotalHours, 0) != 1)
                     {
                         return String.Format("{0} hours ago", Math.Round(notificationAge.TotalHours, 0));
                     }
@@ -143,7 +144,7 @@ namespace Velnorel.AutoUpdate.ApiClient.Library.Models
                 }
                 else
                 {
-                    if (notificationAge.TotalDays > 2)
+                    if (Math.Round(notificationAge.TotalDays, 0) != 1)
                     {
                         return String.Format("{0} days ago", Math.Round(notificationAge.TotalDays, 0));
                     }
