@@ -87,7 +87,7 @@ public class ApplicationNotificationTests
     [Theory]
     [InlineData(1, "1 minute ago")]
     [InlineData(45, "45 minutes ago")]
-    [InlineData(90, "2 hour ago")]
+    [InlineData(90, "2 hours ago")]
     [InlineData(216, "4 hours ago")]
     [InlineData(1500, "1 day ago")]
     [InlineData(4320, "3 days ago")]
