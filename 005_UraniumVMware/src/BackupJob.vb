@@ -274,7 +274,9 @@ Partial Public NotInheritable Class BackupJob
             hardDiskFull = Session.GetDiskFilesLegacy()
         End If
 
-        If ChangeTracking Then
+        ' An incremental level switches change tracking on above, so it lists the disks for the
+        ' block-level path as well.
+        If ChangeTracking Or IncrementalLevel > 0 Then
             ' ChangeType succeeds here only when GetDisks has already returned a ThinDiskInfo
             ' array. Otherwise it throws InvalidCastException.
             confirmedChanged = Convert.ChangeType(Session.GetDisks(directories, True, Nothing), GetType(ThinDiskInfo()))
@@ -526,16 +528,16 @@ Partial Public NotInheritable Class BackupJob
                 Dim previousDiskFailed As Boolean = False
                 Dim lastDiskBackedUp As ThinDiskInfo = Nothing
                 Do
-                    ' On a repeat pass, only the disk stored in lastDiskBackedUp is dropped,
-                    ' matched by GetHashCode. The mode is then set to Incremental before the
-                    ' remaining disks are processed.
+                    ' On a repeat pass, the disk stored in lastDiskBackedUp, matched by
+                    ' GetHashCode, and the disks before it, which the last pass also backed up,
+                    ' are dropped. The fallback mode chosen for the failed disk is kept for the
+                    ' remaining disks.
                     If lastDiskBackedUp IsNot Nothing Then
                         Dim list As New List(Of ThinDiskInfo)
                         For Each confirmedChangedDisk As ThinDiskInfo In confirmedChanged
-                            If confirmedChangedDisk.GetHashCode() <> lastDiskBackedUp.GetHashCode() Then list.Add(confirmedChangedDisk)
+                            If confirmedChangedDisk.GetHashCode() <> lastDiskBackedUp.GetHashCode() Then list.Add(confirmedChangedDisk) Else list.Clear()
                         Next
                         confirmedChanged = list.ToArray()
-                        action = BackupAction.Incremental
                         lastDiskBackedUp = Nothing
                     End If
                     If action = BackupAction.FromStart And Not isFirstPass Then
@@ -676,6 +678,7 @@ Partial Public NotInheritable Class BackupJob
                                     ' The first run of a chain queries with the fixed change ID;
                                     ' later runs use the ID recorded for the disk.
                                     changedBlocks = QueryChangedAreas(Session.GetMoRef(), lastSnapshot.Snapshot, myDiskInfo.key, startOffset, CStr(IIf(firstRun = True, Resources2.GetString(1028058889), myDiskInfo.oldChangeId)))
+                                    previousDiskFailed = False
 
                                 Catch queryEx As Exception
                                     Logger.alert(Resources2.GetString(1028062986) + queryEx.Message)
@@ -1079,7 +1082,7 @@ Partial Public NotInheritable Class BackupJob
 
         If UseSnapshot Then
             ' Removal is tried up to 10 times about a second apart, reopening the session each
-            ' time. After the last failure the run goes on.
+            ' time; a failed reopen is ignored. After the last failure the run goes on.
             Dim attempts As Integer = 10
             While attempts > 0
                 Try
@@ -1088,7 +1091,10 @@ Partial Public NotInheritable Class BackupJob
                     attempts = 0
                 Catch
                     attempts -= 1
-                    Config.Current.Vim.OpenSession()
+                    Try
+                        Config.Current.Vim.OpenSession()
+                    Catch
+                    End Try
                     Threading.Thread.Sleep(1000)
                 End Try
             End While
@@ -1099,9 +1105,11 @@ Partial Public NotInheritable Class BackupJob
         ' Saving is tried up to 30 times one second apart. A failing save delays the run by about
         ' 30 seconds at most before it moves on without a manifest.
         Dim saveAttempts As Integer = 30
+        Dim saved As Boolean = False
         While saveAttempts > 0
             Try
                 manifest.SaveXml(destination + Resources2.GetString(1028061367) + vmName + Resources2.GetString(1028057512))
+                saved = True
                 saveAttempts = 0
             Catch ex As Exception
                 saveAttempts -= 1
@@ -1109,9 +1117,9 @@ Partial Public NotInheritable Class BackupJob
                 Logger.alert(Resources2.GetString(1028061389) + ex.Message + Resources2.GetString(1028061409) + saveAttempts.ToString())
             End Try
         End While
-        ' Old sets are pruned only after the manifest save loop, whether or not the save
-        ' succeeded.
-        DeleteOldBackups()
+        ' Old sets are pruned only once the manifest is saved. Without it, pruning would take the
+        ' set just written for a failed one and delete it.
+        If saved Then DeleteOldBackups()
         endTime = DateTime.Now
         status = Resources2.GetString(1028061433)
     End Sub

@@ -57,15 +57,16 @@ Public NotInheritable Class FileTransfer
                     Do
                         Try
                             blnCopied = objCopy.TryCopy(strSource, strTarget, Nothing)
+                            If Not blnCopied Then Throw New IOException()
                         Catch ae As CancelledException
                             Throw
                         Catch ae As Exception
                             Log.Write(ae.Message)
                             Threading.Thread.Sleep(5000)
                             intAttempt += 1
-                            ' The check follows the sleep, so a file gets 21 failed attempts and
-                            ' about 105 seconds of waiting (21 × 5 s) before the error reaches the
-                            ' outer handler.
+                            ' A False result counts as a failed attempt. The check follows the
+                            ' sleep, so a file gets 21 failed attempts and about 105 seconds of
+                            ' waiting (21 × 5 s) before the error reaches the outer handler.
                             If intAttempt > 20 Then Throw
                         End Try
                     Loop Until blnCopied
@@ -196,14 +197,16 @@ Public NotInheritable Class FileTransfer
                 Do
                     Try
                         blnCopied = objCopy.TryTransfer(strSource, strTarget)
+                        If Not blnCopied Then Throw New IOException()
                     Catch ae As CancelledException
                         Throw
                     Catch ae As Exception
                         Log.Write(ae.Message)
                         Threading.Thread.Sleep(5000)
                         intAttempt += 1
-                        ' Same limit as the copy path: 21 failed attempts, each followed by a
-                        ' 5-second wait, before the exception reaches the outer handler.
+                        ' Same limit as the copy path, a False result included: 21 failed
+                        ' attempts, each followed by a 5-second wait, before the exception
+                        ' reaches the outer handler.
                         If intAttempt > 20 Then Throw
                     End Try
                 Loop Until blnCopied

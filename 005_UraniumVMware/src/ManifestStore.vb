@@ -118,7 +118,9 @@ Public NotInheritable Class ManifestStore
 
     Public Sub AddEntry(fullPath As String, value As String)
         CommonLogic.Components.Logger.message(Resources2.GetString(1028059228) & fullPath & Resources2.GetString(1028059258) & value, CommonLogic.Const.ServiceEvent.Info, String.Empty)
-        Dim folder As String = fullPath.Substring(fullPath.IndexOf(Resources2.GetString(1028059294)) + 1, fullPath.LastIndexOf(Resources2.GetString(1028060305)) - 1)
+        ' The folder runs from after the first separator to the last one; it is empty when the
+        ' path lacks them.
+        Dim folder As String = fullPath.Substring(fullPath.IndexOf(Resources2.GetString(1028059294)) + 1, Math.Max(0, fullPath.LastIndexOf(Resources2.GetString(1028060305)) - fullPath.IndexOf(Resources2.GetString(1028059294)) - 1))
         Dim entryName, pathHash As String
         ' With a backslash, the hash covers the folder without its trailing separator. The other
         ' branch keeps one separator character in the hashed part and skips two for the name.

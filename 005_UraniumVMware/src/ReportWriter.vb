@@ -26,12 +26,12 @@ Partial Public NotInheritable Class ReportWriter
 
         Dim parentMoRef As ManagedObjectReference = Config.Current.Vim.GetManagedObjectProperty(vmMoRef, "parent")
 
-        ' The VM's direct parent is never tested; the first check is on the grandparent, and the
-        ' walk returns the first Folder above it.
+        ' The VM's direct parent, a folder, is never tested; the first check is on the
+        ' grandparent, and the walk returns the first Datacenter above it.
         Do
             parentMoRef = Config.Current.Vim.GetManagedObjectProperty(parentMoRef, "parent")
 
-        Loop Until parentMoRef.type.Equals("Folder")
+        Loop Until parentMoRef.type.Equals("Datacenter")
 
         Return parentMoRef
 
@@ -165,7 +165,7 @@ Partial Public NotInheritable Class ReportWriter
 
                         ' Each disk adds three lines: the backing file, the GetSize flag and the
                         ' VM name.
-                        diskstextsb += CleanField(VMVirtualDeviceBacking.fileName) + Chr(13) + Chr(10) + CStr(GetSize(CType(VMVirtualDevice, VirtualDisk))) & Chr(13) & Chr(10) & Config.Current.Vim.GetManagedObjectProperty(moRef, "summary.config.name") & Chr(13) & Chr(10)
+                        diskstextsb += CleanField(VMVirtualDeviceBacking.fileName) + Chr(13) + Chr(10) + CStr(GetSize(CType(VMVirtualDevice, VirtualDisk))) & Chr(13) & Chr(10) & CleanField(CStr(Config.Current.Vim.GetManagedObjectProperty(moRef, "summary.config.name"))) & Chr(13) & Chr(10)
                     End If
                 Next
 

@@ -30,10 +30,12 @@ Public Class BackupJobTests
         Dim ended As Exception = standIn.Run(job)
 
         Assert.True(CBool(standIn.GetProperty("config.changeTrackingEnabled")))
-        Assert.Null(standIn.GetProperty("snapshot"))
+        Dim snapshots As VirtualMachineSnapshotTree() = CType(standIn.GetProperty("snapshot"), VirtualMachineSnapshotInfo).rootSnapshotList
+        Assert.StartsWith(snapshotPrefix, snapshots.Single().name)
+        Assert.DoesNotContain("0badf00d", snapshots.Single().name)
         Assert.Equal(File.ReadAllText(standIn.DiskFile("web01.vmx")), File.ReadAllText(standIn.CopiesOf("web01.vmx").Single()))
-        ' It ends recording the first file in the manifest, whose folder is cut at hidden separators.
-        Assert.IsType(Of ArgumentOutOfRangeException)(ended)
+        ' It ends reading the devices of its new snapshot, whose property path is hidden.
+        Assert.Contains("InvalidProperty", Assert.IsType(Of ArgumentException)(ended).Message)
     End Sub
 
     <Fact>
@@ -45,8 +47,13 @@ Public Class BackupJobTests
 
         Assert.False(CBool(standIn.GetProperty("config.changeTrackingEnabled")))
         Assert.Equal(File.ReadAllText(standIn.DiskFile("web01.nvram")), File.ReadAllText(standIn.CopiesOf("web01.nvram").Single()))
-        Assert.Empty(standIn.CopiesOf("web01.vmdk"))
-        Assert.IsType(Of ArgumentOutOfRangeException)(ended)
+        Assert.Equal(File.ReadAllText(standIn.DiskFile("web01_1.vmdk")), File.ReadAllText(standIn.CopiesOf("web01_1.vmdk").Single()))
+        Assert.Null(standIn.GetProperty("snapshot"))
+        Dim manifest As New ManifestStore()
+        manifest.LoadXml(Directory.GetFiles(standIn.Folder, "*" & Resources2.GetString(1028057512)).Single())
+        Assert.Equal(4, manifest.BuildFileList(String.Empty).Files.Count)
+        ' It ends pruning old sets below the VM's folder, whose name is joined with a hidden separator.
+        Assert.IsType(Of DirectoryNotFoundException)(ended)
     End Sub
 
     <Fact>
@@ -70,6 +77,16 @@ Public Class BackupJobTests
         Assert.Equal(1, before.Count(Function(l) l.StartsWith("set|")))
         Assert.Equal(2, after.Count(Function(l) l.StartsWith("set|")))
         Assert.Equal(1, after.Except(before).Count(Function(l) l.StartsWith("disk|")))
+    End Sub
+
+    <Fact>
+    Public Sub IncrementalLevelWithoutChangeTrackingRecordsTheDisksInTheChain()
+        Dim job As BackupJob = NewJob()
+        job.IncrementalLevel = 1
+
+        standIn.Run(job)
+
+        Assert.Equal(2, File.ReadAllLines(Path.Combine(standIn.Backups, "web01.chain")).Count(Function(l) l.StartsWith("disk|")))
     End Sub
 
     <Fact>

@@ -150,6 +150,14 @@ Public Class ThinDiskInfoTests
         Assert.NotEqual(first.GetHashCode(), changed.GetHashCode())
         Assert.Equal(first.GetHashCode(), reordered.GetHashCode())
     End Sub
+
+    <Fact>
+    Public Sub IsSameUnitIsFalseForAnotherControllerWithoutReadingTheDefaultUnitNumber()
+        Dim configuration As New Global.Virtualization.ESXi.BackupConfiguration With {.controllerKey = 1000, .unitNumber = 0, .deviceKey = 2000}
+
+        Assert.False(ThinDiskInfo.IsSameUnit(New ThinDiskInfo("ds\vm\a.vmdk", 2000), configuration))
+        Assert.True(ThinDiskInfo.IsSameUnit(New ThinDiskInfo("ds\vm\a.vmdk", 2000, _unitNumber:="0", _controllerKey:=1000), configuration))
+    End Sub
 End Class
 
 Public Class FileTransferTests

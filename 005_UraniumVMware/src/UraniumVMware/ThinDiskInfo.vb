@@ -80,10 +80,10 @@ Public Class ThinDiskInfo
     End Function
     Public Shared Function IsSameUnit(first As ThinDiskInfo, second As Virtualization.ESXi.BackupConfiguration) As Boolean
         Dim ctlKey As Integer = second.controllerKey
-        ' And evaluates all three parts, so ToInt32 always runs and throws on a non-numeric
-        ' unitNumber such as the default "".
-        Dim issamedisk As Boolean = ctlKey.Equals(first.controllerKey) And
-                    second.unitNumber.Equals(Convert.ToInt32(first.unitNumber)) And
+        ' AndAlso stops at the first part that differs, so the unit number is converted only for
+        ' a disk on the same controller, and the default "" of another controller gives False.
+        Dim issamedisk As Boolean = ctlKey.Equals(first.controllerKey) AndAlso
+                    second.unitNumber.Equals(Convert.ToInt32(first.unitNumber)) AndAlso
                     second.deviceKey.Equals(first.key)
         Return issamedisk
     End Function
