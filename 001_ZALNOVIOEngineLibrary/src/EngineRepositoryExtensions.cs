@@ -104,7 +104,7 @@ namespace ZALNOVIO.EngineLibrary
                                 {
                                     return;
                                 });
-								if (parentOutput != null && (int)parentOutput > 0)
+								if (parentOutput != null && parentOutput > 0)
 								{
                                     // Only positive ids are pushed into the search cache.
                                     Parser.ReCacheSingleEntity("SQLServerNotableQuery", parentOutput.Value, parentHashString);

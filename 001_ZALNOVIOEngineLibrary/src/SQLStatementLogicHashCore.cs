@@ -125,30 +125,30 @@ namespace ZALNOVIO.EngineLibrary
             };
             // Visiting fills AliasTokens and WhereClauses and rewrites FullSql in place. This must
             // finish before the tasks read FullSql.
-            foreach (SqlBatch bat in Parser.Parse(this.FullSql).Script.Batches)
+            foreach (SqlBatch batch in Parser.Parse(this.FullSql).Script.Batches)
             {
-                bat.Accept(this);
+                batch.Accept(this);
             }
             // Builds one alternation with an entry per alias. Alias "t" gives
             // (?<=[\s,\(])t\)*\s*\.+, which removes the "t." prefix in " t.col" or "(t.col". With
             // no aliases the pattern is empty, and replacing empty matches with empty text leaves
             // the string unchanged.
             StringBuilder regex = new StringBuilder();
-            bool flag = true;
+            bool first = true;
             foreach (string aliasToken in this.AliasTokens)
             {
-                if (!flag)
+                if (!first)
                 {
                     regex.Append("|");
                 }
                 else
                 {
-                    flag = false;
+                    first = false;
                 }
                 // Only square brackets are escaped, so that bracketed aliases such as [x] match
                 // literally.
-                string str = aliasToken.Replace("[", "\\[").Replace("]", "\\]");
-                regex.Append(string.Concat("(?<=[\\s,\\(])", str, "\\)*\\s*\\.+"));
+                string escapedAlias = aliasToken.Replace("[", "\\[").Replace("]", "\\]");
+                regex.Append(string.Concat("(?<=[\\s,\\(])", escapedAlias, "\\)*\\s*\\.+"));
             }
             // Structure hash. WHERE clause spans in a local copy of the visited text are blanked
             // with padding, so their contents do not count here. The text is then scrubbed,
@@ -156,17 +156,17 @@ namespace ZALNOVIO.EngineLibrary
             string visitedSql = this.FullSql;
             Task<long> logicTask = new Task<long>(() =>
             {
-                long num = (long)0;
-                string str1 = visitedSql;
+                long sum = 0;
+                string structureSql = visitedSql;
                 foreach (SqlWhereClause sqlWhereClause in WhereClauses)
                 {
                     // Same-length padding keeps later clause offsets valid, because no clause
                     // shifts the text that follows it.
-                    str1 = str1.Remove(sqlWhereClause.StartLocation.Offset, sqlWhereClause.Length).
+                    structureSql = structureSql.Remove(sqlWhereClause.StartLocation.Offset, sqlWhereClause.Length).
                         Insert(sqlWhereClause.StartLocation.Offset, string.Empty.PadRight(sqlWhereClause.Length, SQLStatementLogicHashCore.paddingCharacter));
                 }
-                str1 = this.ScrubbSql(str1, regex.ToString());
-                foreach (Token tokenList in Parser.Parse(str1, parseOptions).Script.Tokens.Where<Token>((Token x) =>
+                structureSql = this.ScrubbSql(structureSql, regex.ToString());
+                foreach (Token token in Parser.Parse(structureSql, parseOptions).Script.Tokens.Where<Token>((Token x) =>
                 {
                     int id = x.Id;
                     if (id == SQLStatementLogicHashCore.LexWhiteTokenType || id == SQLStatementLogicHashCore.LexMultilineCommentType || id == SQLStatementLogicHashCore.LexEndOfLineCommentType)
@@ -178,9 +178,9 @@ namespace ZALNOVIO.EngineLibrary
                 {
                     // The result is a plain sum, so it does not depend on token order. Two
                     // statements with the same tokens in a different order give the same value.
-                    num += (long)tokenList.Text.GetHashCode();
+                    sum += token.Text.GetHashCode();
                 }
-                return num;
+                return sum;
             });
             // WHERE clause hash. Each clause's text, with padding stripped, is tokenized and its
             // token hashes are added. The factor 17 keeps a token inside a WHERE clause from
@@ -189,18 +189,18 @@ namespace ZALNOVIO.EngineLibrary
             // clause is read before the clause around it is compacted.
             Task<long> litTask = new Task<long>(() =>
             {
-                long num = (long)0;
+                long sum = 0;
                 foreach (SqlWhereClause sqlWhereClause in Enumerable.Reverse(WhereClauses))
                 {
                     // The clause text already has "?" in place of literals from the visit, so
                     // different literal values give the same contribution.
-                    string str = this.FullSql.Substring(sqlWhereClause.StartLocation.Offset, sqlWhereClause.Length).
+                    string clauseSql = this.FullSql.Substring(sqlWhereClause.StartLocation.Offset, sqlWhereClause.Length).
                         Replace(SQLStatementLogicHashCore.paddingCharacter.ToString(), string.Empty);
                     // The clause is written back padded to its original length, which keeps
                     // offsets valid for any later clause that is not nested in it.
                     this.FullSql = this.FullSql.Remove(sqlWhereClause.StartLocation.Offset, sqlWhereClause.Length).
-                        Insert(sqlWhereClause.StartLocation.Offset, str.PadRight(sqlWhereClause.Length, SQLStatementLogicHashCore.paddingCharacter));
-                    foreach (Token tokenList in Parser.Parse(str, parseOptions).Script.Tokens.Where<Token>((Token x) =>
+                        Insert(sqlWhereClause.StartLocation.Offset, clauseSql.PadRight(sqlWhereClause.Length, SQLStatementLogicHashCore.paddingCharacter));
+                    foreach (Token token in Parser.Parse(clauseSql, parseOptions).Script.Tokens.Where<Token>((Token x) =>
                     {
                         int id = x.Id;
                         if (id == SQLStatementLogicHashCore.LexWhiteTokenType || id == SQLStatementLogicHashCore.LexMultilineCommentType || id == SQLStatementLogicHashCore.LexEndOfLineCommentType)
@@ -212,17 +212,17 @@ namespace ZALNOVIO.EngineLibrary
                     {
                         // The multiplication is done in int before widening to long, so it wraps
                         // on overflow.
-                        num += (long)(tokenList.Text.GetHashCode() * 17);
+                        sum += token.Text.GetHashCode() * 17;
                     }
                 }
-                return num;
+                return sum;
             });
             logicTask.Start();
             litTask.Start();
             // Both partial sums are needed before combining. An exception thrown in either task
             // surfaces here as an AggregateException.
             Task.WaitAll(new Task[] { litTask, logicTask });
-            long num1 = litTask.Result + logicTask.Result;
+            long total = litTask.Result + logicTask.Result;
             // scrubbedSql comes from FullSql as the visit left it. That text includes literal,
             // alias and data-type replacements, and ScrubbSql strips their padding.
             scrubbedSql = this.ScrubbSql(this.FullSql, regex.ToString());
@@ -231,25 +231,25 @@ namespace ZALNOVIO.EngineLibrary
             this.AliasTokens.Clear();
             // BitConverter uses machine byte order, so the 8 bytes are little-endian on the usual
             // platforms.
-            byte[] numArray = BitConverter.GetBytes(num1);
-            return this.VersionBytes.Concat(numArray).ToArray<byte>();
+            byte[] totalBytes = BitConverter.GetBytes(total);
+            return this.VersionBytes.Concat(totalBytes).ToArray<byte>();
         }
 
         private string ScrubbSql(
             string sql,
             string aliasRegexString)
         {
-            string str = SQLStatementLogicHashCore.parameterRegex.Replace(sql, "@?");
-            str = str.Replace(paddingCharacter.ToString(), string.Empty);
-            str = SQLStatementLogicHashCore.asRegex.Replace(str, " ");
-            str = SQLStatementLogicHashCore.commaWhitespaceRegex.Replace(str, ",");
-            str = SQLStatementLogicHashCore.commentsRegex.Replace(str, string.Empty);
-            str = SQLStatementLogicHashCore.stringLiteralsRegex.Replace(str, "\'?\'");
+            string scrubbed = SQLStatementLogicHashCore.parameterRegex.Replace(sql, "@?");
+            scrubbed = scrubbed.Replace(paddingCharacter.ToString(), string.Empty);
+            scrubbed = SQLStatementLogicHashCore.asRegex.Replace(scrubbed, " ");
+            scrubbed = SQLStatementLogicHashCore.commaWhitespaceRegex.Replace(scrubbed, ",");
+            scrubbed = SQLStatementLogicHashCore.commentsRegex.Replace(scrubbed, string.Empty);
+            scrubbed = SQLStatementLogicHashCore.stringLiteralsRegex.Replace(scrubbed, "\'?\'");
             // Removes alias qualifiers, case-insensitively, using the alternation built in
             // CalculateHash.
-            str = Regex.Replace(str, aliasRegexString, string.Empty, RegexOptions.IgnoreCase);
-            str = SQLStatementLogicHashCore.stringRemovePositiveAndNegativeNumbers.Replace(str, "?");
-            return str;
+            scrubbed = Regex.Replace(scrubbed, aliasRegexString, string.Empty, RegexOptions.IgnoreCase);
+            scrubbed = SQLStatementLogicHashCore.stringRemovePositiveAndNegativeNumbers.Replace(scrubbed, "?");
+            return scrubbed;
         }
 
         /// <summary>
@@ -555,8 +555,8 @@ namespace ZALNOVIO.EngineLibrary
             SqlLiteralExpression codeObject)
         {
             int length = codeObject.Length;
-            string str = "?".PadRight(length, SQLStatementLogicHashCore.paddingCharacter);
-            this.FullSql = this.FullSql.Remove(codeObject.StartLocation.Offset, length).Insert(codeObject.StartLocation.Offset, str);
+            string replacement = "?".PadRight(length, SQLStatementLogicHashCore.paddingCharacter);
+            this.FullSql = this.FullSql.Remove(codeObject.StartLocation.Offset, length).Insert(codeObject.StartLocation.Offset, replacement);
             this.IterateChildren(codeObject);
         }
 
@@ -805,9 +805,9 @@ namespace ZALNOVIO.EngineLibrary
             {
                 foreach (Token token in codeObject.Alias.Tokens)
                 {
-                    int offset = token.EndLocation.Offset - token.StartLocation.Offset;
-                    string str = string.Empty.PadRight(offset, SQLStatementLogicHashCore.paddingCharacter);
-                    this.FullSql = this.FullSql.Remove(token.StartLocation.Offset, offset).Insert(token.StartLocation.Offset, str);
+                    int length = token.EndLocation.Offset - token.StartLocation.Offset;
+                    string replacement = string.Empty.PadRight(length, SQLStatementLogicHashCore.paddingCharacter);
+                    this.FullSql = this.FullSql.Remove(token.StartLocation.Offset, length).Insert(token.StartLocation.Offset, replacement);
                     // A HashSet already ignores duplicates. The check only skips a redundant Add.
                     if (!this.AliasTokens.Contains(token.Text))
                     {
@@ -1560,9 +1560,9 @@ namespace ZALNOVIO.EngineLibrary
             {
                 foreach (Token token in codeObject.Alias.Tokens)
                 {
-                    int offset = token.EndLocation.Offset - token.StartLocation.Offset;
-                    string str = string.Empty.PadRight(offset, SQLStatementLogicHashCore.paddingCharacter);
-                    this.FullSql = this.FullSql.Remove(token.StartLocation.Offset, offset).Insert(token.StartLocation.Offset, str);
+                    int length = token.EndLocation.Offset - token.StartLocation.Offset;
+                    string replacement = string.Empty.PadRight(length, SQLStatementLogicHashCore.paddingCharacter);
+                    this.FullSql = this.FullSql.Remove(token.StartLocation.Offset, length).Insert(token.StartLocation.Offset, replacement);
                     if (!this.AliasTokens.Contains(token.Text))
                     {
                         this.AliasTokens.Add(token.Text);
@@ -1886,9 +1886,9 @@ namespace ZALNOVIO.EngineLibrary
         {
             foreach (Token token in codeObject.Alias.Tokens)
             {
-                int offset = token.EndLocation.Offset - token.StartLocation.Offset;
-                string str = string.Empty.PadRight(offset, SQLStatementLogicHashCore.paddingCharacter);
-                this.FullSql = this.FullSql.Remove(token.StartLocation.Offset, offset).Insert(token.StartLocation.Offset, str);
+                int length = token.EndLocation.Offset - token.StartLocation.Offset;
+                string replacement = string.Empty.PadRight(length, SQLStatementLogicHashCore.paddingCharacter);
+                this.FullSql = this.FullSql.Remove(token.StartLocation.Offset, length).Insert(token.StartLocation.Offset, replacement);
                 if (!this.AliasTokens.Contains(token.Text))
                 {
                     this.AliasTokens.Add(token.Text);
@@ -1920,9 +1920,9 @@ namespace ZALNOVIO.EngineLibrary
             // not change the token list.
             foreach (Token token in codeObject.Tokens.Where<Token>((Token x) => x.Id == SQLStatementLogicHashCore.TokenIntegerType).ToList<Token>())
             {
-                int offset = token.EndLocation.Offset - token.StartLocation.Offset;
-                string str = "?".PadRight(offset, SQLStatementLogicHashCore.paddingCharacter);
-                this.FullSql = this.FullSql.Remove(token.StartLocation.Offset, offset).Insert(token.StartLocation.Offset, str);
+                int length = token.EndLocation.Offset - token.StartLocation.Offset;
+                string replacement = "?".PadRight(length, SQLStatementLogicHashCore.paddingCharacter);
+                this.FullSql = this.FullSql.Remove(token.StartLocation.Offset, length).Insert(token.StartLocation.Offset, replacement);
             }
             this.IterateChildren(codeObject);
         }
