@@ -129,41 +129,41 @@ Partial Public NotInheritable Class BackupJob
 
     Private Sub DeleteOldBackups()
         Log.Write(Resources2.GetString(1028057458) + keepCount.ToString())
-        Dim array As String() = IO.Directory.GetDirectories(backupFolder + Resources2.GetString(1028057776) + vmName, Resources2.GetString(1028057479))
-        Dim list As New ArrayList
-        Dim list2 As New ArrayList
-        For Each y As String In array
+        Dim setFolders As String() = IO.Directory.GetDirectories(backupFolder + Resources2.GetString(1028057776) + vmName, Resources2.GetString(1028057479))
+        Dim completeSets As New ArrayList
+        Dim incompleteSets As New ArrayList
+        For Each setFolder As String In setFolders
             ' Folders without a file matching this pattern are removed whatever keepCount is. Only
             ' the others count as kept sets.
-            If IO.Directory.GetFiles(y, Resources2.GetString(1028057501) + vmName + Resources2.GetString(1028057512)).Length <> 0 Then
-                list.Add(y)
+            If IO.Directory.GetFiles(setFolder, Resources2.GetString(1028057501) + vmName + Resources2.GetString(1028057512)).Length <> 0 Then
+                completeSets.Add(setFolder)
             Else
-                list2.Add(y)
+                incompleteSets.Add(setFolder)
             End If
         Next
         ' ArrayList.Sort uses default string comparison, so which sets count as oldest depends on
         ' the folder names sorting in time order.
-        list.Sort()
-        If list.Count > keepCount Then
+        completeSets.Sort()
+        If completeSets.Count > keepCount Then
             ' After sorting, all but the last keepCount folders are deleted. Example: 5 sets with
             ' keepCount 2 delete indices 0 to 2, and keepCount 0 deletes every set. Errors are
             ' swallowed, so one folder that cannot be removed does not stop the rest.
-            For i As Integer = 0 To list.Count - 1 - keepCount
+            For i As Integer = 0 To completeSets.Count - 1 - keepCount
                 Try
-                    CommonLogic.Components.FileSystem.FSHelper.SafeDeleteDirectory(CStr(list.Item(i)), True)
+                    CommonLogic.Components.FileSystem.FSHelper.SafeDeleteDirectory(CStr(completeSets.Item(i)), True)
                 Catch
                 End Try
             Next
         End If
-        For Each text As String In list2
+        For Each folder As String In incompleteSets
             Try
-                CommonLogic.Components.FileSystem.FSHelper.SafeDeleteDirectory(text, True)
+                CommonLogic.Components.FileSystem.FSHelper.SafeDeleteDirectory(folder, True)
             Catch
             End Try
         Next
-        For Each text2 As String In toDelete
+        For Each folder As String In toDelete
             Try
-                CommonLogic.Components.FileSystem.FSHelper.SafeDeleteDirectory(text2, True)
+                CommonLogic.Components.FileSystem.FSHelper.SafeDeleteDirectory(folder, True)
             Catch
             End Try
         Next
@@ -177,11 +177,11 @@ Partial Public NotInheritable Class BackupJob
         status = Resources2.GetString(1028057533)
         ' A foreground thread keeps the process alive until WaitForSignalFile returns, even after
         ' RunBackup ends or throws.
-        Dim dce As New Threading.Thread(AddressOf SignalFileWatcher.WaitForSignalFile)
-        dce.IsBackground = False
-        dce.Start()
+        Dim signalWatcher As New Threading.Thread(AddressOf SignalFileWatcher.WaitForSignalFile)
+        signalWatcher.IsBackground = False
+        signalWatcher.Start()
 
-        Dim line As String = String.Empty
+        Dim vmFolder As String = String.Empty
         destination = GetBackupPath()
 
         Dim volumePath() As String = Nothing
@@ -203,8 +203,8 @@ Partial Public NotInheritable Class BackupJob
         If Session.GetPowerState(Nothing) = 1 Then
             Throw New BackupException(13, vmName, True)
         End If
-        ' line is the VM's folder. It is passed to every file transfer and manifest entry.
-        line = VmLocator.GetVmFolder(Session.GetMoRef())
+        ' vmFolder is the VM's folder. It is passed to every file transfer and manifest entry.
+        vmFolder = VmLocator.GetVmFolder(Session.GetMoRef())
 
         If ResetFirst Then
             Session.Reset()
@@ -239,22 +239,22 @@ Partial Public NotInheritable Class BackupJob
             If ResumeOnly Then
                 If Session.GetPowerState(Nothing) = 2 Then
                     vmConfigSpec = New VirtualMachineConfigSpec With {.changeTrackingEnabled = False, .changeTrackingEnabledSpecified = True}
-                    Dim task2 As ManagedObjectReference = Config.Current.Vim.GetService().ReconfigVM_Task(Session.GetMoRef(), vmConfigSpec)
-                    Config.Current.VimHelper.WaitForTask(task2)
+                    Dim disableTask As ManagedObjectReference = Config.Current.Vim.GetService().ReconfigVM_Task(Session.GetMoRef(), vmConfigSpec)
+                    Config.Current.VimHelper.WaitForTask(disableTask)
                     Session.CreateSnapshot(Resources2.GetString(1028057141), Resources2.GetString(1028057168), False, Verbose)
                     Session.RemoveSnapshot(Resources2.GetString(1028057141))
                     vmConfigSpec = New VirtualMachineConfigSpec With {.changeTrackingEnabled = True, .changeTrackingEnabledSpecified = True}
-                    Dim task4 As ManagedObjectReference = Config.Current.Vim.GetService().ReconfigVM_Task(Session.GetMoRef(), vmConfigSpec)
-                    Config.Current.VimHelper.WaitForTask(task4)
+                    Dim enableTask As ManagedObjectReference = Config.Current.Vim.GetService().ReconfigVM_Task(Session.GetMoRef(), vmConfigSpec)
+                    Config.Current.VimHelper.WaitForTask(enableTask)
                     Session.CreateSnapshot(Resources2.GetString(1028057254), Resources2.GetString(1028057168), False, Verbose)
                     Session.RemoveSnapshot(Resources2.GetString(1028057254))
                 Else
                     vmConfigSpec = New VirtualMachineConfigSpec With {.changeTrackingEnabled = False, .changeTrackingEnabledSpecified = True}
-                    Dim task5 As ManagedObjectReference = Config.Current.Vim.GetService().ReconfigVM_Task(Session.GetMoRef(), vmConfigSpec)
-                    Config.Current.VimHelper.WaitForTask(task5)
+                    Dim disableTask As ManagedObjectReference = Config.Current.Vim.GetService().ReconfigVM_Task(Session.GetMoRef(), vmConfigSpec)
+                    Config.Current.VimHelper.WaitForTask(disableTask)
                     vmConfigSpec = New VirtualMachineConfigSpec With {.changeTrackingEnabled = True, .changeTrackingEnabledSpecified = True}
-                    Dim task6 As ManagedObjectReference = Config.Current.Vim.GetService().ReconfigVM_Task(Session.GetMoRef(), vmConfigSpec)
-                    Config.Current.VimHelper.WaitForTask(task6)
+                    Dim enableTask As ManagedObjectReference = Config.Current.Vim.GetService().ReconfigVM_Task(Session.GetMoRef(), vmConfigSpec)
+                    Config.Current.VimHelper.WaitForTask(enableTask)
                 End If
             End If
         End If
@@ -332,11 +332,11 @@ Partial Public NotInheritable Class BackupJob
 
         Logger.message(Resources2.GetString(1028057332))
 
-        FileTransfer.TransferFiles(hardDiskFull, destination, line, IsFullBackup, False)
+        FileTransfer.TransferFiles(hardDiskFull, destination, vmFolder, IsFullBackup, False)
 
-        For Each text4 As String In hardDiskFull
+        For Each vmFile As String In hardDiskFull
             ' Every disk file is recorded with the VM folder, in change-tracking mode as well.
-            manifest.AddEntry(text4, line)
+            manifest.AddEntry(vmFile, vmFolder)
         Next
         If UseSnapshot Then
             Logger.message(Resources2.GetString(1028056843))
@@ -365,37 +365,30 @@ Partial Public NotInheritable Class BackupJob
 
                     If TypeOf device.backing Is VirtualDiskFlatVer2BackingInfo Then
                         Logger.message(Resources2.GetString(1028056948))
-                        backing = New VirtualDiskFlatVer2BackingInfo
                         backing = device.backing
                     End If
                     If TypeOf device.backing Is VirtualDiskFlatVer1BackingInfo Then
                         Logger.message(Resources2.GetString(1028056993))
-                        backing = New VirtualDiskFlatVer1BackingInfo
                         backing = device.backing
                     End If
                     If TypeOf device.backing Is VirtualDiskPartitionedRawDiskVer2BackingInfo Then
                         Logger.message(Resources2.GetString(1028057042))
-                        backing = New VirtualDiskPartitionedRawDiskVer2BackingInfo
                         backing = device.backing
                     End If
                     If TypeOf device.backing Is VirtualDiskRawDiskMappingVer1BackingInfo Then
                         Logger.message(Resources2.GetString(1028056605))
-                        backing = New VirtualDiskRawDiskMappingVer1BackingInfo
                         backing = device.backing
                     End If
                     If TypeOf device.backing Is VirtualDiskRawDiskVer2BackingInfo Then
                         Logger.message(Resources2.GetString(1028056656))
-                        backing = New VirtualDiskRawDiskVer2BackingInfo
                         backing = device.backing
                     End If
                     If TypeOf device.backing Is VirtualDiskSparseVer1BackingInfo Then
                         Logger.message(Resources2.GetString(1028056718))
-                        backing = New VirtualDiskSparseVer1BackingInfo
                         backing = device.backing
                     End If
                     If TypeOf device.backing Is VirtualDiskSparseVer2BackingInfo Then
                         Logger.message(Resources2.GetString(1028056773))
-                        backing = New VirtualDiskSparseVer2BackingInfo
                         backing = device.backing
                     End If
 
@@ -480,36 +473,36 @@ Partial Public NotInheritable Class BackupJob
 
             Try
                 Logger.message(Resources2.GetString(1028056284))
-                Dim del As String = lastSnapshot.GetSnapshot().Value
+                Dim snapshotId As String = lastSnapshot.GetSnapshot().Value
 
                 ' The snapshot's managed object value is normalized by its hyphen count before it
                 ' reaches InitializeConnection. A purely numeric value gets the prefix that the
                 ' one-hyphen case requires, and a one-hyphen value must already start with it. A
                 ' two-hyphen value containing one marker is cut to the text after another marker.
                 ' Anything else becomes Nothing.
-                Select Case CountChar(del, "-"c)
+                Select Case CountChar(snapshotId, "-"c)
                     Case 0
-                        Dim tmpdel As Integer
-                        If Integer.TryParse(del, tmpdel) Then
-                            del = Resources2.GetString(1028056313) & del
+                        Dim numericId As Integer
+                        If Integer.TryParse(snapshotId, numericId) Then
+                            snapshotId = Resources2.GetString(1028056313) & snapshotId
                         Else
-                            del = Nothing
+                            snapshotId = Nothing
                         End If
                     Case 1
-                        If Not del.StartsWith(Resources2.GetString(1028056313)) Then
-                            del = Nothing
+                        If Not snapshotId.StartsWith(Resources2.GetString(1028056313)) Then
+                            snapshotId = Nothing
                         End If
                     Case 2
-                        If del.Contains(Resources2.GetString(1028055817)) Then
-                            del = del.Substring(del.IndexOf(Resources2.GetString(1028055832)) + 1)
+                        If snapshotId.Contains(Resources2.GetString(1028055817)) Then
+                            snapshotId = snapshotId.Substring(snapshotId.IndexOf(Resources2.GetString(1028055832)) + 1)
                         Else
-                            del = Nothing
+                            snapshotId = Nothing
                         End If
                     Case Else
-                        del = Nothing
+                        snapshotId = Nothing
                 End Select
 
-                esxi.InitializeConnection(Session.MoRef.Value, del, UserName, Password, Host, True, 1UI, 0UI, SSLThumbPrint, String.Empty, String.Empty, String.Empty)
+                esxi.InitializeConnection(Session.MoRef.Value, snapshotId, UserName, Password, Host, True, 1UI, 0UI, SSLThumbPrint, String.Empty, String.Empty, String.Empty)
             Catch ex As Exception
                 Logger.error(Resources2.GetString(1028055840) + ex.Message)
                 esxi.CloseConnection(True)
@@ -533,11 +526,11 @@ Partial Public NotInheritable Class BackupJob
                     ' are dropped. The fallback mode chosen for the failed disk is kept for the
                     ' remaining disks.
                     If lastDiskBackedUp IsNot Nothing Then
-                        Dim list As New List(Of ThinDiskInfo)
+                        Dim remainingDisks As New List(Of ThinDiskInfo)
                         For Each confirmedChangedDisk As ThinDiskInfo In confirmedChanged
-                            If confirmedChangedDisk.GetHashCode() <> lastDiskBackedUp.GetHashCode() Then list.Add(confirmedChangedDisk) Else list.Clear()
+                            If confirmedChangedDisk.GetHashCode() <> lastDiskBackedUp.GetHashCode() Then remainingDisks.Add(confirmedChangedDisk) Else remainingDisks.Clear()
                         Next
-                        confirmedChanged = list.ToArray()
+                        confirmedChanged = remainingDisks.ToArray()
                         lastDiskBackedUp = Nothing
                     End If
                     If action = BackupAction.FromStart And Not isFirstPass Then
@@ -546,15 +539,15 @@ Partial Public NotInheritable Class BackupJob
                         ' it is cleared first to rebuild the path from backupFolder, vmName and
                         ' startTime. The folder already written is moved when the rebuilt path
                         ' differs.
-                        Dim text6 As String = destination
+                        Dim previousDestination As String = destination
                         destination = String.Empty
 
                         Logger.message(Resources2.GetString(1028055909))
                         destination = GetBackupPath()
 
-                        If text6 <> destination Then
-                            Logger.message(Resources2.GetString(1028055931) + text6 + Resources2.GetString(1028055963) + destination)
-                            IO.Directory.Move(text6, destination)
+                        If previousDestination <> destination Then
+                            Logger.message(Resources2.GetString(1028055931) + previousDestination + Resources2.GetString(1028055963) + destination)
+                            IO.Directory.Move(previousDestination, destination)
                         End If
                     End If
 
@@ -594,23 +587,23 @@ Partial Public NotInheritable Class BackupJob
                                 ' in previous is still present, the original error is rethrown; if
                                 ' it has vanished, the error lists the snapshots that remain.
                                 Session.RefreshSnapshots()
-                                Dim diskFailAtFirstStep As Boolean = False
-                                For Each myObj As BackupRecord In Session.Snapshots
-                                    If myObj.Snapshot.Value = previous Then
-                                        diskFailAtFirstStep = True
+                                Dim snapshotStillPresent As Boolean = False
+                                For Each record As BackupRecord In Session.Snapshots
+                                    If record.Snapshot.Value = previous Then
+                                        snapshotStillPresent = True
                                     End If
                                 Next
-                                If diskFailAtFirstStep Then
+                                If snapshotStillPresent Then
                                     Logger.error(Resources2.GetString(1028055742) + initEx.Message)
                                 Else
-                                    Dim s6 As String = Resources2.GetString(1028055771)
+                                    Dim message As String = Resources2.GetString(1028055771)
 
                                     Dim snaps As String = String.Empty
-                                    For Each myObj4 As BackupRecord In Session.Snapshots
-                                        snaps = snaps + myObj4.Snapshot.Value + Resources2.GetString(1028055439)
+                                    For Each record As BackupRecord In Session.Snapshots
+                                        snaps = snaps + record.Snapshot.Value + Resources2.GetString(1028055439)
                                     Next
-                                    Logger.error(s6 & Resources2.GetString(1028055446) & previous & Resources2.GetString(1028055473) & snaps)
-                                    Throw New Exception(s6)
+                                    Logger.error(message & Resources2.GetString(1028055446) & previous & Resources2.GetString(1028055473) & snaps)
+                                    Throw New Exception(message)
                                 End If
                                 Throw initEx
                             End If
@@ -621,14 +614,14 @@ Partial Public NotInheritable Class BackupJob
                         Do
 
                             Logger.message(Resources2.GetString(1028055499))
-                            Dim configuration2 As New Global.Virtualization.ESXi.BackupConfiguration
+                            Dim diskConfiguration As New Global.Virtualization.ESXi.BackupConfiguration
 
                             If action = BackupAction.Full Then
                                 Logger.message(Resources2.GetString(1028055514))
                                 ' Full mode sends one area covering the whole disk, from 0 to
                                 ' capacity, without querying. It leaves the page loop at the Exit
                                 ' Do below.
-                                configuration2.changedAreas.Add(New Global.Virtualization.ESXi.ChangedArea(0, capacity))
+                                diskConfiguration.changedAreas.Add(New Global.Virtualization.ESXi.ChangedArea(0, capacity))
 
                                 ' On a later pass, a disk read in Full or FromStart mode is
                                 ' written as a full image, because firstRun drives the type set
@@ -646,7 +639,7 @@ Partial Public NotInheritable Class BackupJob
                                     myDiskInfo.oldChangeId = Resources2.GetString(1028058889)
                                     previousDiskFailed = False
 
-                                    Log.Write(Resources2.GetString(1028057293) + CStr(204) + Resources2.GetString(1028057726) + configuration2.diskFileName)
+                                    Log.Write(Resources2.GetString(1028057293) + CStr(204) + Resources2.GetString(1028057726) + diskConfiguration.diskFileName)
                                 Catch queryEx As Exception
                                     Logger.alert(Resources2.GetString(1028062986) + queryEx.Message)
                                     previousDiskFailed = True
@@ -661,9 +654,8 @@ Partial Public NotInheritable Class BackupJob
                                 ' A reply without changed areas adds nothing for this page, but
                                 ' startOffset still advances.
                                 If changedBlocks.changedArea IsNot Nothing Then
-                                    Dim array4 = changedBlocks.changedArea
-                                    For Each extent As DiskChangeExtent In array4
-                                        configuration2.changedAreas.Add(New Global.Virtualization.ESXi.ChangedArea(extent.start, extent.length))
+                                    For Each extent As DiskChangeExtent In changedBlocks.changedArea
+                                        diskConfiguration.changedAreas.Add(New Global.Virtualization.ESXi.ChangedArea(extent.start, extent.length))
                                     Next
                                 End If
 
@@ -704,9 +696,8 @@ Partial Public NotInheritable Class BackupJob
                                 End Try
 
                                 If changedBlocks.changedArea IsNot Nothing Then
-                                    Dim array4 = changedBlocks.changedArea
-                                    For Each extent As DiskChangeExtent In array4
-                                        configuration2.changedAreas.Add(New Global.Virtualization.ESXi.ChangedArea(extent.start, extent.length))
+                                    For Each extent As DiskChangeExtent In changedBlocks.changedArea
+                                        diskConfiguration.changedAreas.Add(New Global.Virtualization.ESXi.ChangedArea(extent.start, extent.length))
                                     Next
                                 End If
                             ElseIf action = BackupAction.Retry Then
@@ -720,31 +711,31 @@ Partial Public NotInheritable Class BackupJob
                             If myDiskInfo.path Is Nothing Then
                                 Logger.alert(Resources2.GetString(1028063147))
                             End If
-                            configuration2.path = myDiskInfo.path
+                            diskConfiguration.path = myDiskInfo.path
 
                             If myDiskInfo.hash Is Nothing Then
                                 Logger.alert(Resources2.GetString(1028063185))
                             End If
-                            configuration2.diskHash = myDiskInfo.hash
+                            diskConfiguration.diskHash = myDiskInfo.hash
 
                             If myDiskInfo.diskName Is Nothing Then
                                 Logger.alert(Resources2.GetString(1028063231))
                             End If
-                            configuration2.diskFileName = myDiskInfo.diskName
+                            diskConfiguration.diskFileName = myDiskInfo.diskName
                             If myDiskInfo.oldChangeId Is Nothing Then
                                 Logger.alert(Resources2.GetString(1028062752))
                             End If
-                            configuration2.oldChangeId = myDiskInfo.oldChangeId
+                            diskConfiguration.oldChangeId = myDiskInfo.oldChangeId
                             If myDiskInfo.changeId Is Nothing Then
                                 Logger.alert(Resources2.GetString(1028062801))
                             End If
-                            configuration2.changeId = myDiskInfo.changeId
-                            configuration2.capacity = capacity
+                            diskConfiguration.changeId = myDiskInfo.changeId
+                            diskConfiguration.capacity = capacity
 
                             ' firstRun decides whether the library writes a full or an incremental
                             ' image.
-                            configuration2.type = CInt(IIf(firstRun = True, Global.Virtualization.ESXi.BackupType.full, Global.Virtualization.ESXi.BackupType.incremental))
-                            configuration2.uuid = myDiskInfo.uuid
+                            diskConfiguration.type = CInt(IIf(firstRun = True, Global.Virtualization.ESXi.BackupType.full, Global.Virtualization.ESXi.BackupType.incremental))
+                            diskConfiguration.uuid = myDiskInfo.uuid
 
                             If Session Is Nothing Then
                                 Logger.alert(Resources2.GetString(1028062842))
@@ -784,9 +775,9 @@ Partial Public NotInheritable Class BackupJob
                                             Logger.alert(Resources2.GetString(1028062959))
                                         End If
                                         Logger.message(Resources2.GetString(1028062464) + myDiskInfo.key.ToString() + Resources2.GetString(1028056056) + myDiskInfo.unitNumber + Resources2.GetString(1028062501) + virtualDisk.key.ToString() + Resources2.GetString(1028056056) + virtualDisk.unitNumber.ToString())
-                                        configuration2.controllerKey = virtualDisk.controllerKey
-                                        configuration2.deviceKey = virtualDisk.key
-                                        configuration2.unitNumber = virtualDisk.unitNumber
+                                        diskConfiguration.controllerKey = virtualDisk.controllerKey
+                                        diskConfiguration.deviceKey = virtualDisk.key
+                                        diskConfiguration.unitNumber = virtualDisk.unitNumber
 
                                         If virtualDisk.backing Is Nothing Then
                                             Dim msg2 As String
@@ -798,71 +789,71 @@ Partial Public NotInheritable Class BackupJob
                                         ' other backing, and a missing one, is treated as thin.
                                         If virtualDisk.backing IsNot Nothing AndAlso TypeOf virtualDisk.backing Is VirtualDiskFlatVer2BackingInfo Then
 
-                                            Dim base As VirtualDiskFlatVer2BackingInfo = DirectCast(virtualDisk.backing, VirtualDiskFlatVer2BackingInfo)
+                                            Dim flatBacking As VirtualDiskFlatVer2BackingInfo = DirectCast(virtualDisk.backing, VirtualDiskFlatVer2BackingInfo)
 
-                                            configuration2.thinProvisioned = base.thinProvisioned
+                                            diskConfiguration.thinProvisioned = flatBacking.thinProvisioned
                                         Else
                                             If virtualDisk.backing Is Nothing Then Logger.message(Resources2.GetString(1028062592))
-                                            configuration2.thinProvisioned = True
+                                            diskConfiguration.thinProvisioned = True
                                         End If
 
                                         ' The controller stays Invalid when no controller key
                                         ' matches. This is only logged, and the disk is still
                                         ' added.
-                                        configuration2.controller = Global.Virtualization.ESXi.ControllerType.Invalid
+                                        diskConfiguration.controller = Global.Virtualization.ESXi.ControllerType.Invalid
 
-                                        For Each scsi_disk As VirtualDevice In Config.Current.VimHelper.GetProperty(Session.GetMoRef(), Resources2.GetString(1028056913))
-                                            If TypeOf scsi_disk Is VirtualIDEController Then
+                                        For Each device As VirtualDevice In Config.Current.VimHelper.GetProperty(Session.GetMoRef(), Resources2.GetString(1028056913))
+                                            If TypeOf device Is VirtualIDEController Then
                                                 Logger.message(Resources2.GetString(1028062629))
-                                                Dim ideController As VirtualIDEController = DirectCast(scsi_disk, VirtualIDEController)
+                                                Dim ideController As VirtualIDEController = DirectCast(device, VirtualIDEController)
                                                 If ideController.key = virtualDisk.controllerKey Then
-                                                    configuration2.controller = Global.Virtualization.ESXi.ControllerType.ide
-                                                    configuration2.busNumber = ideController.busNumber
+                                                    diskConfiguration.controller = Global.Virtualization.ESXi.ControllerType.ide
+                                                    diskConfiguration.busNumber = ideController.busNumber
                                                 End If
                                             End If
 
-                                            If TypeOf scsi_disk Is VirtualBusLogicController Then
+                                            If TypeOf device Is VirtualBusLogicController Then
                                                 Logger.message(Resources2.GetString(1028062654))
-                                                Dim busLogicController As VirtualBusLogicController = DirectCast(scsi_disk, VirtualBusLogicController)
+                                                Dim busLogicController As VirtualBusLogicController = DirectCast(device, VirtualBusLogicController)
                                                 If busLogicController.key = virtualDisk.controllerKey Then
-                                                    configuration2.controller = Global.Virtualization.ESXi.ControllerType.buslogic
-                                                    configuration2.busNumber = busLogicController.busNumber
+                                                    diskConfiguration.controller = Global.Virtualization.ESXi.ControllerType.buslogic
+                                                    diskConfiguration.busNumber = busLogicController.busNumber
                                                 End If
                                             End If
 
-                                            If TypeOf scsi_disk Is VirtualLsiLogicController Then
+                                            If TypeOf device Is VirtualLsiLogicController Then
                                                 Logger.message(Resources2.GetString(1028062681))
 
-                                                Dim lsilogicController As VirtualLsiLogicController = DirectCast(scsi_disk, VirtualLsiLogicController)
+                                                Dim lsilogicController As VirtualLsiLogicController = DirectCast(device, VirtualLsiLogicController)
                                                 If lsilogicController.key = virtualDisk.controllerKey Then
-                                                    configuration2.controller = Global.Virtualization.ESXi.ControllerType.lsilogic
-                                                    configuration2.busNumber = lsilogicController.busNumber
+                                                    diskConfiguration.controller = Global.Virtualization.ESXi.ControllerType.lsilogic
+                                                    diskConfiguration.busNumber = lsilogicController.busNumber
                                                 End If
                                             End If
 
-                                            If TypeOf scsi_disk Is VirtualLsiLogicSASController Then
+                                            If TypeOf device Is VirtualLsiLogicSASController Then
                                                 Logger.message(Resources2.GetString(1028062712))
 
-                                                Dim lsilogicSASController As VirtualLsiLogicSASController = DirectCast(scsi_disk, VirtualLsiLogicSASController)
+                                                Dim lsilogicSASController As VirtualLsiLogicSASController = DirectCast(device, VirtualLsiLogicSASController)
                                                 If lsilogicSASController.key = virtualDisk.controllerKey Then
-                                                    configuration2.controller = Global.Virtualization.ESXi.ControllerType.lsilogicSAS
-                                                    configuration2.busNumber = lsilogicSASController.busNumber
+                                                    diskConfiguration.controller = Global.Virtualization.ESXi.ControllerType.lsilogicSAS
+                                                    diskConfiguration.busNumber = lsilogicSASController.busNumber
                                                 End If
                                             End If
 
-                                            If TypeOf scsi_disk Is ParaVirtualSCSIController Then
+                                            If TypeOf device Is ParaVirtualSCSIController Then
                                                 Logger.message(Resources2.GetString(1028062247))
 
-                                                Dim paravirtualController As ParaVirtualSCSIController = DirectCast(scsi_disk, ParaVirtualSCSIController)
+                                                Dim paravirtualController As ParaVirtualSCSIController = DirectCast(device, ParaVirtualSCSIController)
 
                                                 If paravirtualController.key = virtualDisk.controllerKey Then
-                                                    configuration2.controller = Global.Virtualization.ESXi.ControllerType.paravirtual
-                                                    configuration2.busNumber = paravirtualController.busNumber
+                                                    diskConfiguration.controller = Global.Virtualization.ESXi.ControllerType.paravirtual
+                                                    diskConfiguration.busNumber = paravirtualController.busNumber
                                                 End If
                                             End If
                                         Next
 
-                                        If configuration2.controller = Global.Virtualization.ESXi.ControllerType.Invalid Then
+                                        If diskConfiguration.controller = Global.Virtualization.ESXi.ControllerType.Invalid Then
                                             Logger.alert(Resources2.GetString(1028062278))
                                         End If
 
@@ -872,9 +863,9 @@ Partial Public NotInheritable Class BackupJob
 
                             ' Each page's call returns a size. The value from the last call is
                             ' what the free-space check and the final size comparison use.
-                            currentFileSize = esxi.AddDiskSectorInfo(configuration2, initHandle)
+                            currentFileSize = esxi.AddDiskSectorInfo(diskConfiguration, initHandle)
                             If action = BackupAction.Full Then
-                                Log.Write(Resources2.GetString(1028057293) + CStr(203) + Resources2.GetString(1028057726) + configuration2.diskFileName)
+                                Log.Write(Resources2.GetString(1028057293) + CStr(203) + Resources2.GetString(1028057726) + diskConfiguration.diskFileName)
                                 Exit Do
                             Else
                                 ' QueryChangedDiskAreas can answer for only part of the disk, so
@@ -897,9 +888,9 @@ Partial Public NotInheritable Class BackupJob
 
                         Log.Write(Resources2.GetString(1028062354) + esxi.GetDiskCount().ToString() + Resources2.GetString(1028057726) + myDiskInfo.path)
 
-                        Dim text7 As String = IO.Path.Combine(destination, myDiskInfo.hash + Resources2.GetString(1028062375))
-                        currentFile = text7
-                        Log.Progress(text7, 0, currentFileSize)
+                        Dim imageFile As String = IO.Path.Combine(destination, myDiskInfo.hash + Resources2.GetString(1028062375))
+                        currentFile = imageFile
+                        Log.Progress(imageFile, 0, currentFileSize)
                         readingCurrentFile = True
                         Try
                             Logger.message(Resources2.GetString(1028062379))
@@ -908,10 +899,10 @@ Partial Public NotInheritable Class BackupJob
                             If AppState.Cancelled Then
                                 Throw New CancelledException()
                             End If
-                            ' isDiskPresent is True when any of the three names fails IsValidName.
-                            Dim isDiskPresent As Boolean = (Not IsValidName(myDiskInfo.path)) Or (Not IsValidName(vmName)) Or (Not IsValidName(destination))
+                            ' hasInvalidName is True when any of the three names fails IsValidName.
+                            Dim hasInvalidName As Boolean = (Not IsValidName(myDiskInfo.path)) Or (Not IsValidName(vmName)) Or (Not IsValidName(destination))
 
-                            If isDiskPresent Then
+                            If hasInvalidName Then
                                 Dim msg As String = Resources2.GetString(1028062401)
                                 Logger.error(Resources2.GetString(1028061984) + backupEx.Message)
                                 Throw New Exception(msg)
@@ -928,14 +919,14 @@ Partial Public NotInheritable Class BackupJob
                         Logger.message(Resources2.GetString(1028062082))
                         esxi.ConsolidateDisk(initHandle)
                         Logger.message(Resources2.GetString(1028062132))
-                        Dim fileInfo As New IO.FileInfo(text7)
+                        Dim fileInfo As New IO.FileInfo(imageFile)
                         ' A file whose length differs from the size the library reported fails the
                         ' whole run through the generic handler below.
                         If fileInfo.Length <> currentFileSize Then
                             Logger.error(Resources2.GetString(1028062167) + currentFileSize.ToString() + Resources2.GetString(1028062201) + fileInfo.Length.ToString())
                             Throw New Exception(Resources2.GetString(1028062167) + currentFileSize.ToString() + Resources2.GetString(1028062201) + fileInfo.Length.ToString())
                         End If
-                        Log.Progress(text7, currentFileSize, currentFileSize)
+                        Log.Progress(imageFile, currentFileSize, currentFileSize)
 
                     Next
 
@@ -999,7 +990,7 @@ Partial Public NotInheritable Class BackupJob
                     End Try
                     Config.Current.Vim.CloseSession()
                 End If
-                Throw New BackupException(Convert.ToInt32(23), ex.Message, True)
+                Throw New BackupException(23, ex.Message, True)
             End Try
 
             Try
@@ -1017,7 +1008,7 @@ Partial Public NotInheritable Class BackupJob
             End If
             Try
                 Logger.message(Resources2.GetString(1028061516))
-                FileTransfer.TransferFiles(volumePath, destination, line, IsFullBackup, True)
+                FileTransfer.TransferFiles(volumePath, destination, vmFolder, IsFullBackup, True)
             Catch ex As Exception
                 Logger.error(Resources2.GetString(1028061530) + ex.Message)
                 If UseSnapshot Then
@@ -1041,7 +1032,7 @@ Partial Public NotInheritable Class BackupJob
                 Throw
             End Try
             For Each volume As String In volumePath
-                manifest.AddEntry(volume, line)
+                manifest.AddEntry(volume, vmFolder)
             Next
         End If
 
