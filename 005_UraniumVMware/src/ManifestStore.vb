@@ -6,8 +6,6 @@ Public NotInheritable Class ManifestStore
     Private m_dsXml As DataSet
 
     Public Sub New(tableName As String)
-        m_dsXml = Nothing
-
         m_dsXml = New DataSet
         m_dsXml.DataSetName = Resources2.GetString(1028059545)
         ' The header table is added before the list table, so it becomes Tables(0) and the list
@@ -25,8 +23,6 @@ Public NotInheritable Class ManifestStore
     End Sub
 
     Public Sub New()
-        m_dsXml = Nothing
-
         ' The tables and their order come only from the file read by LoadXml.
         m_dsXml = New DataSet
     End Sub

@@ -47,7 +47,7 @@ Public Class ThinDiskInfo
 
 
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
-        Dim objInstance As ThinDiskInfo = CType(Convert.ChangeType(obj, GetType(ThinDiskInfo)), ThinDiskInfo)
+        Dim objInstance As ThinDiskInfo = CType(obj, ThinDiskInfo)
         With objInstance
             ' hash, unitNumber, controllerKey and uuid are not part of equality.
             Return .changeId = changeId AndAlso
@@ -66,9 +66,9 @@ Public Class ThinDiskInfo
         Dim hash As Long
         ' The byte sum ignores character order. Non-ASCII characters all encode as the same byte.
         For Each c As Byte In Encoding.ASCII.GetBytes(changeId & contentId & diskName & fileName & key.ToString & oldChangeIdDate.ToString & path)
-            hash += Convert.ToInt16(c)
+            hash += c
         Next
-        Return LongToInteger(CLng(hash))
+        Return LongToInteger(hash)
     End Function
 
     Public Function LongToInteger(ByVal value As Long) As Integer
@@ -79,13 +79,11 @@ Public Class ThinDiskInfo
         Return converter.IntValue
     End Function
     Public Shared Function IsSameUnit(first As ThinDiskInfo, second As Virtualization.ESXi.BackupConfiguration) As Boolean
-        Dim ctlKey As Integer = second.controllerKey
         ' AndAlso stops at the first part that differs, so the unit number is converted only for
         ' a disk on the same controller, and the default "" of another controller gives False.
-        Dim issamedisk As Boolean = ctlKey.Equals(first.controllerKey) AndAlso
+        Return second.controllerKey.Equals(first.controllerKey) AndAlso
                     second.unitNumber.Equals(Convert.ToInt32(first.unitNumber)) AndAlso
                     second.deviceKey.Equals(first.key)
-        Return issamedisk
     End Function
 
 
